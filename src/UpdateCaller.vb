@@ -62,6 +62,12 @@ Public Class UpdateCaller
 
 	End Sub
 
+	Public Sub Check4Update()
+		' Suche im Hintergrund, das Ergebnis kommt in UpdateAvailableCallback an
+		_UPDTask = New SearchUpdateTask(AddressOf _UPD.SearchUpdate)
+		_UPDTask.BeginInvoke(AddressOf UpdateAvailableCallback, Nothing)
+	End Sub
+
 	Private Sub UpdateAvailableCallback(ar As IAsyncResult)
 		Dim result As Updater.SearchResult = _UPDTask.EndInvoke(ar)
 		If result = Updater.SearchResult.Yes Then
