@@ -30,8 +30,9 @@ Public Class Class_LORVEVIKImport
             count = sKey.GetSubKeyNames().Length
 
             For i As Integer = 0 To count - 1
-                If Mid(keyname(i).ToString, 1, 10) = "LORVEVIK-Verein" Then
-                    If IsNumeric(Mid(keyname(i).ToString, 12, 1)) Then
+                ' e.g. "LORVEVIK-Verein 5"; registry names are compared without regard to case
+                If StrComp(Mid(keyname(i).ToString, 1, 15), "LORVEVIK-Verein", CompareMethod.Text) = 0 Then
+                    If IsNumeric(Mid(keyname(i).ToString, 17, 1)) Then
                         ' If several subkeys match, the last one listed wins because sKey is
                         ' overwritten each time.
                         fullkeyname = keypath & "\" & keyname(i).ToString
