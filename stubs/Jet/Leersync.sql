@@ -15,7 +15,7 @@ INSERT INTO sqlite_sequence (name, seq) VALUES ('tbl_N_Abteilung', 1);
 
 CREATE TABLE tbl_Mitglied (
     ID_Mitglied INTEGER PRIMARY KEY AUTOINCREMENT,
-    Mitgliedsnummer INTEGER,
+    Mitgliedsnummer INTEGER UNIQUE,
     ID_Anrede INTEGER,
     Vorname TEXT,
     Nachname TEXT,

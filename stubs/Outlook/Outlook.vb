@@ -113,7 +113,8 @@ Namespace Microsoft.Office.Interop.Outlook
                         Next
                         For Each u As XElement In e.Elements("Eigenschaft")
                             Dim typ As OlUserPropertyType = CType(CInt(u.@Typ), OlUserPropertyType)
-                            k.UserProperties.Add(u.@Name, typ).Value = If(typ = OlUserPropertyType.olNumber, CObj(Double.Parse(u.@Wert, Globalization.CultureInfo.InvariantCulture)), u.@Wert)
+                            Dim eigenschaft As UserProperty = k.UserProperties.Add(u.@Name, typ)
+                            If u.@Wert IsNot Nothing Then eigenschaft.Value = If(typ = OlUserPropertyType.olNumber, CObj(Double.Parse(u.@Wert, Globalization.CultureInfo.InvariantCulture)), u.@Wert)
                         Next
                         o.Elemente.Add(k)
                     Case "Verteiler"
@@ -140,7 +141,7 @@ Namespace Microsoft.Office.Interop.Outlook
                     Next
                     For Each u As UserProperty In k.UserProperties.Liste
                         xk.Add(New XElement("Eigenschaft", New XAttribute("Name", u.Name), New XAttribute("Typ", CInt(u.Type)),
-                                            New XAttribute("Wert", Convert.ToString(u.Value, Globalization.CultureInfo.InvariantCulture))))
+                                            If(u.Value Is Nothing, Nothing, New XAttribute("Wert", Convert.ToString(u.Value, Globalization.CultureInfo.InvariantCulture)))))
                     Next
                     x.Add(xk)
                 Else
