@@ -25,6 +25,7 @@ Friend Module Hilfen
     Friend Function Hauptfenster(Optional ByVal registriert As Boolean = True, Optional ByVal neustart As Boolean = False) As frm_StartOutlookUpdate
         If neustart Then
             Schliessen()
+            Global.SolsaLin.My.MySettings.Default.Reload()
         Else
             File.Delete(Environment.GetEnvironmentVariable("OUTLOOK_STANDIN"))
             ' jede Übertragung speichert ihre Optionen, der nächste Start lädt sie: zurück auf die Vorgaben

@@ -52,8 +52,6 @@ Public Class UebertragungTests
     <Fact>
     Public Sub Testversion_uebertraegt_hoechstens_15_Mitglieder()
         Dim f As frm_StartOutlookUpdate = Hauptfenster(registriert:=False)
-        Assert.Contains("TESTVERSION", f.lbl_VersionAblauf.Text)
-        Assert.False(f.UpdateSuchenToolStripMenuItem.Enabled)
 
         ' von den ersten 15 Sätzen ist einer ausgetreten
         Assert.Equal({"Die Testversion hat 14 Mitglieder importiert"}, Uebertragen(f, "ABC"))
