@@ -12,14 +12,19 @@ Public Module Server
         Listener.Start()
         Console.WriteLine("Update-Server-Stand-in auf http://127.0.0.1:" & Port & "/ mit " & IO.Path.GetFullPath(Ordner))
         Do
-            Using Client As Net.Sockets.TcpClient = Listener.AcceptTcpClient()
-                Try
-                    Beantworten(Client.GetStream(), Ordner)
-                Catch ex As IO.IOException
-                    ' Client hat abgebrochen, z.B. ein abgebrochener Download
-                End Try
-            End Using
+            Dim Client As Net.Sockets.TcpClient = Listener.AcceptTcpClient()
+            Threading.ThreadPool.QueueUserWorkItem(Sub() Bedienen(Client, Ordner))
         Loop
+    End Sub
+
+    Private Sub Bedienen(ByVal Client As Net.Sockets.TcpClient, ByVal Ordner As String)
+        Using Client
+            Try
+                Beantworten(Client.GetStream(), Ordner)
+            Catch ex As IO.IOException
+                ' Client hat abgebrochen, z.B. ein abgebrochener Download
+            End Try
+        End Using
     End Sub
 
     Private Sub Beantworten(ByVal Strom As Net.Sockets.NetworkStream, ByVal Ordner As String)
