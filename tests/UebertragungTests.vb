@@ -65,6 +65,7 @@ Public Class UebertragungTests
         f.cb_ImportAustritt.Checked = True
         Uebertragen(f, "ABC")
         Assert.Equal("LORVEVIK Verein", Kontakt(Kontakte(), 1005).Categories)
+        Assert.Equal({"05.05.1950|31.12.2019"}, Abfrage("SELECT Geburtsdatum, Austritt FROM tbl_Mitglied WHERE Mitgliedsnummer = 1005"))
 
         f.cb_austrittInVerteiler.Checked = True
         Uebertragen(f, "ABC")
