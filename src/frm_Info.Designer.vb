@@ -39,7 +39,6 @@ Partial Class frm_Info
         '
         'btn_OK
         '
-        Me.btn_OK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btn_OK.Location = New System.Drawing.Point(177, 72)
         Me.btn_OK.Name = "btn_OK"
         Me.btn_OK.Size = New System.Drawing.Size(75, 23)

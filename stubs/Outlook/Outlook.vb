@@ -15,7 +15,6 @@ Namespace Microsoft.Office.Interop.Outlook
     End Enum
 
     Public Enum OlUserPropertyType
-        olText = 1
         olNumber = 3
     End Enum
 
