@@ -35,17 +35,45 @@ Public Class FensterTests
         Assert.False(f.txt_benutzerDefOrdner.Visible Or f.cb_AsSubfolder.Visible)
         Assert.Equal(hoehe, f.gb_KontaktOrdner.Height)
 
-        f.rb_UserDefOrdner.Checked = True
-        f.txt_benutzerDefOrdner.Text = "Verein"
-        f.cb_AsSubfolder.Checked = False
-        f.ckb_Verteilerlisten.Checked = True
-        f.ckb_TelMailContact.Checked = True
-        Uebertragen(f, "QQQ")
+        ' die Einstellungen speichert das Programm selbst, als eigener Prozess unter seiner eigenen Konfiguration,
+        ' bei der Übertragung; nach dem nächsten Start überträgt es ohne Eingabe mit dem, was es wiederhergestellt hat
+        Dim gespeichert As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SolsaLin")
+        If Directory.Exists(gespeichert) Then Directory.Delete(gespeichert, True)
+        Dim eingaben As New List(Of String)
+        Dim klick = Sub(c As Control, bereich As Rectangle)
+                        If bereich.IsEmpty Then bereich = c.ClientRectangle
+                        Dim p As Point = f.PointToClient(c.PointToScreen(New Point(bereich.X + bereich.Width \ 2, bereich.Y + bereich.Height \ 2)))
+                        eingaben.Add("mousemove --window {0} " & p.X & " " & p.Y & " click 1 sleep 0.3")
+                    End Sub
+        klick(f.txt_Mandant, Nothing) : eingaben.Add("type ABC")
+        klick(f.rb_UserDefOrdner, Nothing)
+        klick(f.txt_benutzerDefOrdner, Nothing) : eingaben.Add("key ctrl+a type Verein")
+        f.myTabControl.SelectedIndex = 1
+        klick(f.myTabControl, f.myTabControl.GetTabRect(1))
+        klick(f.ckb_Verteilerlisten, Nothing)
+        klick(f.ckb_TelMailContact, Nothing)
+        klick(f.myTabControl, f.myTabControl.GetTabRect(0))
+        Dim starten As Integer = eingaben.Count
+        klick(f.btn_Update, Nothing)
+        Schliessen()
+        Dim uebertragen = Sub(fenster As String, von As Integer)
+                              For Each eingabe As String In eingaben.Skip(von)
+                                  ProzessTests.Xdotool(String.Format(eingabe, fenster))
+                              Next
+                              ProzessTests.Xdotool("windowfocus " & ProzessTests.Xdotool("search --sync --name ""^Import erfolgreich$""") & " key Return")
+                              ProzessTests.DateiBeenden(fenster)
+                          End Sub
+        Dim programm As String = Path.Combine(Bin, "SolsaLin.exe")
+        Assert.True(ProzessTests.EndetNach(programm, "LORVEVIK-2-Outlook", Sub(fenster) uebertragen(fenster, 0)))
+        File.Delete(Environment.GetEnvironmentVariable("OUTLOOK_STANDIN"))
+        Assert.True(ProzessTests.EndetNach(programm, "LORVEVIK-2-Outlook", Sub(fenster) uebertragen(fenster, starten)))
 
-        f = Hauptfenster(neustart:=True)
-        Assert.Equal({"QQQ", "Verein"}, {f.txt_Mandant.Text, f.txt_benutzerDefOrdner.Text})
-        Assert.True(f.rb_UserDefOrdner.Checked And f.ckb_Verteilerlisten.Checked And f.ckb_TelMailContact.Checked)
-        Assert.False(f.cb_AsSubfolder.Checked)
+        ' Mandant ABC, eigener Ordner "Verein" neben Kontakte, Verteilerlisten, Kontakte nur mit Telefon oder Email
+        Dim ordner As Outlook.MAPIFolder = Kontakte().Parent.Folders.Item("Verein")
+        Assert.Empty(KontakteIn(Kontakte()))
+        Assert.NotNull(Kontakt(ordner, 1004))
+        Assert.Null(Kontakt(ordner, 1006))
+        Assert.NotEmpty(Verteiler("LORVEVIK Fußball"))
     End Sub
 
     <Fact>

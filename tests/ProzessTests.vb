@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class ProzessTests
 
-    Private Shared Function Xdotool(ByVal argumente As String) As String
+    Friend Shared Function Xdotool(ByVal argumente As String) As String
         Dim p As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & argumente) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim ausgabe As String = p.StandardOutput.ReadToEnd()
         p.WaitForExit()
@@ -11,7 +11,7 @@ Public Class ProzessTests
     End Function
 
     ' startet exe und wartet auf ein Fenster mit dem Titel; Ergebnis: ob der Prozess nach bedienen endet
-    Private Shared Function EndetNach(ByVal exe As String, ByVal titel As String, ByVal bedienen As Action(Of String)) As Boolean
+    Friend Shared Function EndetNach(ByVal exe As String, ByVal titel As String, ByVal bedienen As Action(Of String)) As Boolean
         Using p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False})
             Try
                 Dim fenster As String = Xdotool("search --sync --name ""^" & titel & "$""").Split(CChar(vbLf))(0)
@@ -37,12 +37,13 @@ Public Class ProzessTests
 
     <Fact>
     Public Sub Datei_Beenden_beendet_das_Programm()
-        Assert.True(EndetNach(Path.Combine(Bin, "SolsaLin.exe"), "LORVEVIK-2-Outlook",
-            Sub(fenster)
-                Xdotool("mousemove --window " & fenster & " 37 14 click 1")
-                Threading.Thread.Sleep(500)
-                Xdotool("mousemove --window " & fenster & " 40 38 click 1")
-            End Sub))
+        Assert.True(EndetNach(Path.Combine(Bin, "SolsaLin.exe"), "LORVEVIK-2-Outlook", AddressOf DateiBeenden))
+    End Sub
+
+    Friend Shared Sub DateiBeenden(ByVal fenster As String)
+        Xdotool("mousemove --window " & fenster & " 37 14 click 1")
+        Threading.Thread.Sleep(500)
+        Xdotool("mousemove --window " & fenster & " 40 38 click 1")
     End Sub
 
 End Class
