@@ -73,7 +73,7 @@ Public Class UpdateCaller
 		If result = Updater.SearchResult.Yes Then
 			RaiseEvent UpdateFound()
 			Dim meth As New MethodInvoker(AddressOf RunUpdate)
-			_ParentForm.Invoke(meth)
+			_ParentForm.BeginInvoke(meth)
 		Else
 			MessageBox.Show("Es wurden keine neuen Updates gefunden", "Ergebnisse der Suche", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Dim m As New MethodInvoker(AddressOf CloseForm)

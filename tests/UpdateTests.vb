@@ -64,10 +64,13 @@ Public Class UpdateTests
         ServerStarten("9.9.9.9")
         Dim version As String = Nothing
         Dim datei As String = Nothing
+        Dim frei, freiBeimDialog, io As Integer
+        Threading.ThreadPool.GetAvailableThreads(frei, io)
         Dim meldungen As List(Of String) = Suchen(
             Function(d)
                 If d.InstallButton.Visible Then
                     version = d.ProgramVersionNameLabel.Text
+                    Threading.ThreadPool.GetAvailableThreads(freiBeimDialog, io)
                     d.InstallButton.PerformClick()
                     Return False
                 End If
@@ -80,6 +83,8 @@ Public Class UpdateTests
 
         Assert.Empty(meldungen)
         Assert.Equal("SolsaLin 9.9.9.9", version)
+        ' der Thread der Suche wartet nicht auf den Dialog, er ist wieder frei (sonst endet End nach OK nicht)
+        Assert.True(freiBeimDialog >= frei)
         Assert.StartsWith(Path.GetTempPath, datei)
         Assert.EndsWith(".exe", datei)
         Assert.Equal(File.ReadAllBytes(Path.Combine(Bin, "SolsaLin-Setup.exe")), File.ReadAllBytes(datei))
@@ -119,8 +124,9 @@ Public Class UpdateTests
         Assert.Equal({"Es wurden keine neuen Updates gefunden"}, Suchen(Function(d) True))
     End Sub
 
-    ' Check4UpdateManual wartet auf die Suche; unter Mono hängt ein synchroner Abruf auf einem Thread mit
-    ' WinForms-SynchronizationContext bis zur Zeitüberschreitung, darum läuft der Aufruf auf eigenem Thread
+    ' Check4UpdateManual wartet auf die Suche. Im Programm läuft es auf dem Thread des Fensters; hier im
+    ' Test-Host wartete dort eine Suche nach dem Neustart des Server-Stand-ins bis zur Zeitüberschreitung
+    ' (100 s), darum läuft der Aufruf auf eigenem Thread
     Private Shared Function Manuell(ByVal suche As UpdateCaller, Optional ByVal nebenbei As Action = Nothing) As List(Of String)
         Dim t As New Threading.Thread(AddressOf suche.Check4UpdateManual)
         Return Meldungen(Sub()
