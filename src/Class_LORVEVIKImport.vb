@@ -36,6 +36,7 @@ Public Class Class_LORVEVIKImport
                         ' If several subkeys match, the last one listed wins because sKey is
                         ' overwritten each time.
                         fullkeyname = keypath & "\" & keyname(i).ToString
+                        sKey.Close()
                         sKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(fullkeyname)
                     End If
                 End If
@@ -44,6 +45,7 @@ Public Class Class_LORVEVIKImport
             ' A missing Application_Path value makes ToString throw, which the outer Catch turns
             ' into "".
             keypath = sKey.GetValue("Application_Path").ToString
+            sKey.Close()
 
             Return keypath
         Catch ex As Exception
@@ -57,7 +59,9 @@ Public Class Class_LORVEVIKImport
         ' The ini name is appended directly, so Application_Path must end with a backslash.
         Dim inifilepath As String = IniPath & "v-2000.ini"
 
-        Dim dataFile As System.IO.FileStream = New System.IO.FileStream(inifilepath, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        ' The ini file is only read: without one there is no data path, and none is created.
+        If Not System.IO.File.Exists(inifilepath) Then Return ""
+        Dim dataFile As System.IO.FileStream = New System.IO.FileStream(inifilepath, IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As System.IO.StreamReader = New System.IO.StreamReader(dataFile)
 
         sr.BaseStream.Seek(0, IO.SeekOrigin.Begin)

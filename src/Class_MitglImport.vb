@@ -72,9 +72,10 @@ Public Class Class_MitglImport
                     Exit Function
                 End If
 
-                ' read dataset
+                ' read dataset: like ReadMitgl, every block not behind 4C 80 is skipped, and a file
+                ' that ends after such a block has no record left to count
                 readCount = 1
-                While &H4C <> dataRead(0) And &H80 <> dataRead(1) And readCount > 0
+                While (&H4C <> dataRead(0) Or &H80 <> dataRead(1)) And readCount > 0
                     Call Array.Clear(dataRead, 0, dataRead.Length)
                     readCount = mitglStream.Read(dataRead, 0, dataRead.Length)
                     Call Array.Clear(dataRead, 0, dataRead.Length)
@@ -82,7 +83,7 @@ Public Class Class_MitglImport
                 End While
                 Call Array.Clear(dataRead, 0, dataRead.Length)
                 Call mitglStream.Read(dataRead, 0, dataRead.Length)
-                counter += 1
+                If readCount > 0 Then counter += 1
             End While
 
             ' Reopening rewinds to the start of the file for ReadMitgl, but pos is not reset, so

@@ -76,7 +76,8 @@ Public Class Class_PoolImport
                     Array.Clear(dataRead, 0, dataRead.Length)
                     Call poolStream.Read(dataRead, 0, dataRead.Length)
                     Array.Clear(dataRead, 0, dataRead.Length)
-                    Call poolStream.Read(dataRead, 0, 2)
+                    ' the file may end after a skipped block
+                    If poolStream.Read(dataRead, 0, 2) <= 0 Then Return "bmpEOFbmp"
                 End While
 
                 Array.Clear(dataRead, 0, dataRead.Length)

@@ -188,6 +188,9 @@ Public Class UpdateDialog
                     IO.File.Move(_tempfile, _SFD.FileName)
                 Catch ex As Exception
                     MsgBox(ex.Message & vbNewLine & ex.StackTrace, MsgBoxStyle.Exclamation)
+                    ' am gewählten Ort liegt nichts zum Installieren: wie ein fehlgeschlagener Download
+                    DownloadComplete(sender, False)
+                    Exit Sub
                 End Try
             End If
 

@@ -161,13 +161,10 @@ Public Class Updater
 		Dim request As WebRequest = WebRequest.Create(url)
 		request.Method = "GET"
 
-		Dim response As WebResponse = request.GetResponse()
-		Dim sr As StreamReader = New StreamReader(response.GetResponseStream)
-		Dim data As String = sr.ReadToEnd
-		sr.Close()
-		response.Close()
-
-		Return data
+		Using response As WebResponse = request.GetResponse(), sr As StreamReader = New StreamReader(response.GetResponseStream)
+			Dim data As String = sr.ReadToEnd
+			Return data
+		End Using
 	End Function
 
 	Private Sub ParseVersionFileContent()
@@ -182,13 +179,14 @@ Public Class Updater
 			_WebClient = New WebClient
 			Dim uri As New Uri(_BuildURL)
 			_WebClient.DownloadFileAsync(uri, ziel)
+			Return True
 		Catch ex As UriFormatException
 			MessageBox.Show(ex.Message)
 		End Try
 	End Function
 
 	Public Sub CancelDownload()
-		_WebClient.CancelAsync()
+		If _WebClient IsNot Nothing Then _WebClient.CancelAsync()
 	End Sub
 
 	Private Sub WebClient_DownloadProgressChanged(sender As Object, e As DownloadProgressChangedEventArgs) Handles _WebClient.DownloadProgressChanged

@@ -579,7 +579,7 @@ Public Class frm_StartOutlookUpdate
                         DeleteSatzCmd = New OleDb.OleDbCommand(c_Deletestring, myConnString)
                         DeleteSatzCmd.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        MessageBox.Show(ex.Message, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
 
 
@@ -587,6 +587,8 @@ Public Class frm_StartOutlookUpdate
 
             End If
 
+            ' Rows that saved no contact (left, or without phone and mail) close their reader here.
+            If Not Fachgruppe.IsClosed Then Fachgruppe.Close()
 
             tspgb_Load.PerformStep()
 
@@ -1152,8 +1154,9 @@ Public Class frm_StartOutlookUpdate
         Usercmd.Parameters.AddWithValue("@Email", AktEmail)
         Usercmd.Parameters.AddWithValue("@Homepage", AktHomepage)
 
-        ' Any failure in this chain is swallowed. The member then has no tbl_Mitglied row, and
-        ' deleteContact later deletes an Outlook contact with that number.
+        ' A failure in this chain is reported and stops the run, because a member without a
+        ' tbl_Mitglied row would lose its Outlook contact in deleteContact. Only a member insert
+        ' refused for a number that already has its row (a repeated transfer) is passed over.
         Try
             RowsAffected = Usercmd.ExecuteNonQuery()
 
@@ -1175,6 +1178,11 @@ Public Class frm_StartOutlookUpdate
             RowsAffected = InsertCMDAbt.ExecuteNonQuery()
 
         Catch error_found As Exception
+            If MNr <> 0 Or Find_ID("ID_Mitglied", "tbl_Mitglied", "Mitgliedsnummer", AktMNr, "", 0, "", 0, 0) = 0 Then
+                MessageBox.Show("Folgender Importfehler ist aufgetreten:" & vbCrLf & "Mitglied " & Trim(sAkt_M_Info(0)) & " (" & sAkt_M_Info(1) & "): " & error_found.Message & _
+                                vbCrLf & vbCrLf & "Importvorgang wird abgebrochen", "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                letItRun = False
+            End If
         End Try
 
 
@@ -1344,8 +1352,9 @@ Public Class frm_StartOutlookUpdate
         ' RegistryPath must end with a backslash, because the file name is appended directly.
         PfadIni = RegistryPath & "v-2000.ini"
 
-        ' OpenOrCreate creates an empty ini file when none exists.
-        fsIni = New FileStream(PfadIni, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+        ' The ini file is only read: without one there is no path, and none is created.
+        If Not File.Exists(PfadIni) Then Return ""
+        fsIni = New FileStream(PfadIni, FileMode.Open, FileAccess.Read)
         srIni = New StreamReader(fsIni)
         srIni.BaseStream.Seek(0, SeekOrigin.Begin)
 

@@ -50,6 +50,17 @@ Public Class UebertragungTests
     End Sub
 
     <Fact>
+    Public Sub Mitglied_ohne_Zeile_in_Sync_haelt_an_und_behaelt_seinen_Kontakt()
+        Dim f As frm_StartOutlookUpdate = Hauptfenster()
+        Uebertragen(f, "ABC")
+        ' nächster Start: die Arbeitsdatenbank nimmt Mitglied 1003 nicht an
+        f = Hauptfenster(neustart:=True)
+        Abfrage("CREATE TRIGGER ohne1003 BEFORE INSERT ON tbl_Mitglied WHEN NEW.Mitgliedsnummer = 1003 BEGIN SELECT RAISE(ABORT, 'gesperrt'); END")
+        Assert.StartsWith("Folgender Importfehler ist aufgetreten:" & vbCrLf & "Mitglied 1003 (Müller, Jürgen): ", Uebertragen(f, "ABC").Single)
+        Assert.NotNull(Kontakt(Kontakte(), 1003))
+    End Sub
+
+    <Fact>
     Public Sub Testversion_uebertraegt_hoechstens_15_Mitglieder()
         Dim f As frm_StartOutlookUpdate = Hauptfenster(registriert:=False)
 
