@@ -9,7 +9,7 @@ Public Class Class_LORVEVIKImport
     Friend Shared Function getIniPathFromRegistry() As String
         Try
             Dim sKey As Microsoft.Win32.RegistryKey
-            Dim keypath, workpath As String
+            Dim keypath As String
             Dim keyname(), fullkeyname As String
             Dim count As Integer
 
@@ -31,11 +31,11 @@ Public Class Class_LORVEVIKImport
 
             For i As Integer = 0 To count - 1
                 ' e.g. "LORVEVIK-Verein 5"; registry names are compared without regard to case
-                If StrComp(Mid(keyname(i).ToString, 1, 15), "LORVEVIK-Verein", CompareMethod.Text) = 0 Then
-                    If IsNumeric(Mid(keyname(i).ToString, 17, 1)) Then
+                If StrComp(Mid(keyname(i), 1, 15), "LORVEVIK-Verein", CompareMethod.Text) = 0 Then
+                    If IsNumeric(Mid(keyname(i), 17, 1)) Then
                         ' If several subkeys match, the last one listed wins because sKey is
                         ' overwritten each time.
-                        fullkeyname = keypath & "\" & keyname(i).ToString
+                        fullkeyname = keypath & "\" & keyname(i)
                         sKey.Close()
                         sKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(fullkeyname)
                     End If
@@ -70,16 +70,16 @@ Public Class Class_LORVEVIKImport
             inistream = sr.ReadLine
         End While
         ' searching for Path
-        Dim VereinLORVEVIK As String = ""
+        Dim sectionName As String = ""
         ' Stops at a line starting with "Pfad" or at the next section header: a line of two or
         ' more characters equals its inner text put back in brackets only when it starts with "["
         ' and ends with "]".
-        While Not Mid(inistream, 1, 4) = "Pfad" And Not inistream = "[" & VereinLORVEVIK & "]" And Not sr.EndOfStream
+        While Not Mid(inistream, 1, 4) = "Pfad" And Not inistream = "[" & sectionName & "]" And Not sr.EndOfStream
             inistream = sr.ReadLine
             If inistream.Length >= 2 Then
-                VereinLORVEVIK = Mid(inistream, 2, inistream.Length - 2)
+                sectionName = Mid(inistream, 2, inistream.Length - 2)
             Else
-                VereinLORVEVIK = ""
+                sectionName = ""
             End If
         End While
 
@@ -113,11 +113,7 @@ Public Class Class_LORVEVIKImport
 
     ' show the list of existing mandanten
     Public Shared Function showMandanten() As System.Array
-        Dim retVal() As String = Nothing
-
-        retVal = getMandanten(getDataPathFromIni(getIniPathFromRegistry))
-
-        Return retVal
+        Return getMandanten(getDataPathFromIni(getIniPathFromRegistry))
     End Function
 
 End Class

@@ -101,7 +101,6 @@ Public Class Class_MitglImport
     ''' </summary>
     Public Function ReadMitgl()
         Dim dataRead() As Byte
-        Dim dataString As String
         Dim returnString As String
         Dim eof As Boolean = False
 
@@ -141,9 +140,8 @@ Public Class Class_MitglImport
                             ' bytes, which come back as NUL characters in the string.
                             Call Array.Clear(dataRead, 0, dataRead.Length)
                             Call mitglStream.Read(dataRead, 0, dataRead.Length)
-                            dataString = System.Text.Encoding.Default.GetString(dataRead)
+                            returnString = System.Text.Encoding.Default.GetString(dataRead)
                             pos += 1
-                            returnString = dataString
                         End If
                     Else
                         returnString = "bmpEOFbmp"
@@ -186,9 +184,8 @@ Public Class Class_MitglImport
                     If Not eof Then
                         Call Array.Clear(dataRead, 0, dataRead.Length)
                         Call mitglStream.Read(dataRead, 0, dataRead.Length)
-                        dataString = System.Text.Encoding.Default.GetString(dataRead)
+                        returnString = System.Text.Encoding.Default.GetString(dataRead)
                         pos += 1
-                        returnString = dataString
                     End If
                 Else
                     returnString = "bmpEOFbmp"

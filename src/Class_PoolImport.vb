@@ -53,7 +53,6 @@ Public Class Class_PoolImport
     ''' </summary>
     Public Function ReadPool()
         Dim dataRead() As Byte
-        Dim dataString As String
         Dim returnString As String
 
         If poolOpen = True Then
@@ -82,9 +81,8 @@ Public Class Class_PoolImport
 
                 Array.Clear(dataRead, 0, dataRead.Length)
                 Call poolStream.Read(dataRead, 0, dataRead.Length)
-                dataString = System.Text.Encoding.Default.GetString(dataRead)
+                returnString = System.Text.Encoding.Default.GetString(dataRead)
                 pos += 1
-                returnString = dataString
             Else
                 returnString = "bmpEOFbmp"
             End If
