@@ -162,8 +162,7 @@ Public Class Updater
 		request.Method = "GET"
 
 		Using response As WebResponse = request.GetResponse(), sr As StreamReader = New StreamReader(response.GetResponseStream)
-			Dim data As String = sr.ReadToEnd
-			Return data
+			Return sr.ReadToEnd
 		End Using
 	End Function
 

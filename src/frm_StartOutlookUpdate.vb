@@ -23,7 +23,7 @@ Public Class frm_StartOutlookUpdate
     Private mTxt As String
     Private strLeerDB As String = "Leersync.icx"
     Private strSyncDB As String = "Sync.icx"
-    Dim DatenPfad As String = Application.StartupPath.ToString
+    Dim DatenPfad As String = Application.StartupPath
 
     ''' <summary>
     ''' copyDB must run before checkVersion, which reads tbl_Version from the fresh temp copy.
@@ -94,8 +94,7 @@ Public Class frm_StartOutlookUpdate
 
     End Sub
     Private Sub Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Help.Click
-        Dim HelpPath As String = Application.StartupPath.ToString
-        Dim HelpFile As String = HelpPath & "\help\lorvevik-2-outlook-help.chm"
+        Dim HelpFile As String = Application.StartupPath & "\help\lorvevik-2-outlook-help.chm"
         System.Windows.Forms.Help.ShowHelp(frm_Update, HelpFile)
 
     End Sub
@@ -188,15 +187,13 @@ Public Class frm_StartOutlookUpdate
             pb_info.Visible = True
             lbl_infotext.Visible = True
             gb_Verteiler.Height += 45
-            Dim Location As New System.Drawing.Point(6, 85)
-            ckb_neuVerteiler.Location = Location
+            ckb_neuVerteiler.Location = New System.Drawing.Point(6, 85)
         Else
             pb_info.Visible = False
             lbl_infotext.Visible = False
             ckb_neuVerteiler.Checked = False
             gb_Verteiler.Height -= 45
-            Dim Location As New System.Drawing.Point(6, 40)
-            ckb_neuVerteiler.Location = Location
+            ckb_neuVerteiler.Location = New System.Drawing.Point(6, 40)
 
         End If
     End Sub
@@ -226,7 +223,7 @@ Public Class frm_StartOutlookUpdate
         'Kontakteordner Benutzerdefiniert wählen
         lbl_KontOrdner.Visible = True
         txt_benutzerDefOrdner.Visible = True
-        If txt_benutzerDefOrdner.Text.ToString.Trim = "" Then
+        If txt_benutzerDefOrdner.Text.Trim = "" Then
             txt_benutzerDefOrdner.Text = "LORVEVIK Verein"
         End If
         If rb_UserDefOrdner.Checked Then
@@ -256,7 +253,7 @@ Public Class frm_StartOutlookUpdate
 
         DatasetEinstellen()
 
-        InfoPool = My.Computer.FileSystem.GetFileInfo(ImportMandanten.getPoolPath.ToString)
+        InfoPool = My.Computer.FileSystem.GetFileInfo(ImportMandanten.getPoolPath)
         ' The existence of the pool file alone decides whether the client exists.
         If File.Exists(InfoPool.FullName) Then
             FileLen = CInt(InfoPool.Length)
@@ -323,7 +320,7 @@ Public Class frm_StartOutlookUpdate
                 custmyFolder = AppOutlook.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
             Else
                 'Setzen als Unterordner von Kommunikationsordnern
-                custmyFolder = CType(AppOutlook.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts), Outlook.MAPIFolder).Parent
+                custmyFolder = AppOutlook.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts).Parent
             End If
 
             ' Folders.Add throws when the name already exists. In that case the existing folder
@@ -475,14 +472,13 @@ Public Class frm_StartOutlookUpdate
                     Contact.Save()
                     intCountOutlook += 1
 
-                    Dim heute As Date = Now
                     'Prüfen ob Mitgl. zum aktuellen Datum noch dabei ist
                     Dim austrittsdatum As Date
                     Dim AktuellesDatum As Date
 
                     ' The round trip through the short date string drops the time, so the
                     ' comparison below is by date only.
-                    AktuellesDatum = CDate(heute.ToShortDateString)
+                    AktuellesDatum = CDate(Now.ToShortDateString)
                     austrittsdatum = myReader("Austritt")
 
                     If cb_austrittInVerteiler.Checked = True Then  'Austritt in Verteiler
@@ -525,12 +521,11 @@ Public Class frm_StartOutlookUpdate
                 End If
 
             Else
-                Dim heute As Date = Now
                 'Prüfen ob Mitgl. zum aktuellen Datum noch dabei ist
                 Dim austrittsdatum As Date
                 Dim AktuellesDatum As Date
 
-                AktuellesDatum = CDate(heute.ToShortDateString)
+                AktuellesDatum = CDate(Now.ToShortDateString)
                 austrittsdatum = myReader("Austritt")
 
 
@@ -660,9 +655,7 @@ Public Class frm_StartOutlookUpdate
     ''' new list with this name.
     ''' </summary>
     Private Sub verteilerLAnlegen(ByVal Contact As Outlook.ContactItem, ByVal AddressListe As Outlook.MAPIFolder, ByVal VerteilerName As String)
-        Dim Verteiler As String = "LORVEVIK Verein-" & mTxt
         Dim CustReci As Outlook.Recipient
-        Dim namespc As Outlook.NameSpace = AppOutlook.GetNamespace("MAPI")
         Dim CLItem As Outlook.DistListItem
 
         Try
@@ -679,12 +672,12 @@ Public Class frm_StartOutlookUpdate
         If letItRun = False Then
             Abort()
         Else
-            CustReci = AddressListe.Session.CreateRecipient(Contact.FullName.ToString)
+            CustReci = AddressListe.Session.CreateRecipient(Contact.FullName)
             Try
 
                 ' Resolving against the address book can raise the Outlook access prompt described
                 ' in lbl_infotext. A contact that fails to resolve is simply not added.
-                CustReci = AddressListe.Session.CreateRecipient(Contact.FullName.ToString)
+                CustReci = AddressListe.Session.CreateRecipient(Contact.FullName)
                 CustReci.Resolve()
                 CLItem.AddMember(CustReci)
 
@@ -809,7 +802,6 @@ Public Class frm_StartOutlookUpdate
         Dim AktAbt_Bez As String
         Dim AktSatzart As String
         Dim sSQL As String
-        Dim LoadDS As String
         Dim retAbt As Integer
 
         '
@@ -817,9 +809,8 @@ Public Class frm_StartOutlookUpdate
         ImportPool = New Class_PoolImport(sBestand)
         ImportPool.openPool()
         Pool_DS = ImportPool.ReadPool
-        LoadDS = Pool_DS
 
-        Select Case LoadDS
+        Select Case Pool_DS
 
             Case "bmpFNObmp"
                 ' open failed
@@ -836,8 +827,6 @@ Public Class frm_StartOutlookUpdate
                 AktPartnerID = 0
 
                 ' Daten der Abteilungen einlesen und in Abteilung Tabellen schreiben
-
-                LoadDS = ""
 
                 Do While Not (Pool_DS = "bmpEOFbmp")
                     AktPartnerID = AktPartnerID + 1
@@ -910,8 +899,6 @@ Public Class frm_StartOutlookUpdate
         Dim KartAktuell As Long
         Dim Fehlermeldung As String = ""
         Dim ImportMitgl As Class_MitglImport
-        Dim AktMitgl_DS As String
-        Dim LoadDS As String
         Mitgl_DS = Space(3200)
 
         ImportMitgl = New Class_MitglImport(sMandant)
@@ -923,9 +910,8 @@ Public Class frm_StartOutlookUpdate
         tspgb_Load.Visible = True
 
         Mitgl_DS = ImportMitgl.ReadMitgl
-        LoadDS = Mitgl_DS
 
-        Select Case LoadDS
+        Select Case Mitgl_DS
             Case "bmpFNObmp"
                 ' open failed
                 tspgb_Load.Visible = False
@@ -938,8 +924,6 @@ Public Class frm_StartOutlookUpdate
                 cn.Open()
                 ' Open connection.
                 KartAktuell = 0
-
-                AktMitgl_DS = ""
 
 
                 conn.ConnectionString = cn.ConnectionString
@@ -956,14 +940,13 @@ Public Class frm_StartOutlookUpdate
 
                     KartAktuell = KartAktuell + 1
 
-                    AktMitgl_DS = Mitgl_DS
                     'Progressbar
                     tspgb_Load.PerformStep()
                     'Auf Schließen des Programms reagieren - dann sofortigen abbruch durchführen
 
                     Application.DoEvents()
 
-                    Speichern_Mitgl_DS(cn, ID_Mandant, AktMitgl_DS)
+                    Speichern_Mitgl_DS(cn, ID_Mandant, Mitgl_DS)
 
                     Me.Refresh()
                     Mitgl_DS = ImportMitgl.ReadMitgl()
@@ -980,7 +963,7 @@ Public Class frm_StartOutlookUpdate
 
     End Function
 
-    Private Sub Speichern_Mitgl_DS(ByVal m_Conn As Object, ByVal ID_Bestand As Long, ByVal sMitgl_DS As String)
+    Private Sub Speichern_Mitgl_DS(ByVal m_Conn As OleDb.OleDbConnection, ByVal ID_Bestand As Long, ByVal sMitgl_DS As String)
         Dim AktMNr As Long
         Dim ALP As String()
         Dim AST As String()
@@ -1011,14 +994,13 @@ Public Class frm_StartOutlookUpdate
         Dim MNr_ID As Long 'vorläufige Mitglieds ID
         Dim AbtID As Long
         Dim AbtMstCmd As Data.OleDb.OleDbCommand
-        Dim MaxPartner As Long
         Application.DoEvents()
 
         If Not letItRun Then Exit Sub
 
         'Löschen aller Zeilen in der tbl_In_Abteilung_Temp
         sSQL = "  DELETE FROM tbl_In_Abteilung_Temp"
-        AbtMstCmd = New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+        AbtMstCmd = New Data.OleDb.OleDbCommand(sSQL, m_Conn)
         RowsAffected = AbtMstCmd.ExecuteNonQuery()
 
         ' Field layout by start position: number 1 (10 chars), UID 11, first name 61, last name
@@ -1033,7 +1015,7 @@ Public Class frm_StartOutlookUpdate
         RecPos = RecPos + 10
         sAkt_M_Info(0) = sSQL
         ALP(0) = Trim(Mid(sMitgl_DS, RecPos, 15)) 'UID
-        ALP(1) = CStr(1) ' Akt_Partner_Satzart bei neuen Mitgliedern immer 1
+        ALP(1) = "1" ' Akt_Partner_Satzart bei neuen Mitgliedern immer 1
 
         RecPos = RecPos + 50
         AktVorname = Trim(Replace(Mid(sMitgl_DS, RecPos, 35), "'", ""))
@@ -1085,23 +1067,22 @@ Public Class frm_StartOutlookUpdate
             AST(1) = CStr(AbtID)
 
             'Write Beziehung into temp Tabelle
-            MaxPartner = AbtID
             RecPos = RecPos + 28
 
 
             ' Every temp row gets this same fixed ID. The UPDATE after the member insert
             ' overwrites it with the new ID_Mitglied.
-            MNr_ID = CLng(1122334455)
+            MNr_ID = 1122334455
             ' An AbtID of 1 or less adds no department row for this slot.
-            If MaxPartner > 1 Then
+            If AbtID > 1 Then
                 'temp Tabelle anlegen ID_Mitglied vorerst leer - Lesen nachher in tempTabelle für Abteilungszuordnung
                 sSqlFields = " ID_Mitglied,ID_Abt_Nr "
-                sSqlValues = CStr(MNr_ID) & " ,'" & CStr(MaxPartner) & "'"
+                sSqlValues = CStr(MNr_ID) & " ,'" & CStr(AbtID) & "'"
                 sSqlValues = Replace(sSqlValues, "'NULL'", "NULL")
                 sSQL = "  INSERT INTO tbl_In_Abteilung_Temp ( " & sSqlFields & " )  VALUES (" & sSqlValues & ");"
 
                 Dim MySqlCmd As Data.OleDb.OleDbCommand
-                MySqlCmd = New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+                MySqlCmd = New Data.OleDb.OleDbCommand(sSQL, m_Conn)
                 RowsAffected = MySqlCmd.ExecuteNonQuery()
 
 
@@ -1141,7 +1122,7 @@ Public Class frm_StartOutlookUpdate
         sSQL = "  INSERT INTO tbl_Mitglied ( " & sSqlFields & " )  VALUES (" & sSqlValues & ");"
 
 
-        Usercmd = New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+        Usercmd = New Data.OleDb.OleDbCommand(sSQL, m_Conn)
         Usercmd.Parameters.AddWithValue("@Vorname", AktVorname)
         Usercmd.Parameters.AddWithValue("@Nachname", AktNachname)
         Usercmd.Parameters.AddWithValue("@Strasse", Replace(AktStrasse, "'", ""))
@@ -1162,19 +1143,19 @@ Public Class frm_StartOutlookUpdate
 
             ' Diff. Massnahmen durchführen, um die ID's der Mitglieder, die in Outlook importiert werden sollen, zu verwalten
             sSQL = "  SELECT MAX(ID_Mitglied) FROM tbl_Mitglied "
-            Dim CmdID As New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+            Dim CmdID As New Data.OleDb.OleDbCommand(sSQL, m_Conn)
             ' This relies on the row just inserted having the highest ID_Mitglied.
             MNr = CmdID.ExecuteScalar()
 
             sSQL = " UPDATE tbl_In_Abteilung_Temp SET ID_Mitglied = " & MNr
 
-            Dim FindMNrCmd As New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+            Dim FindMNrCmd As New Data.OleDb.OleDbCommand(sSQL, m_Conn)
             RowsAffected = FindMNrCmd.ExecuteScalar()
 
             sSQL = "   INSERT INTO tbl_In_Abteilung ( ID_Mitglied, ID_Abt_Nr )" & _
             " SELECT ID_Mitglied, ID_Abt_Nr FROM tbl_In_Abteilung_Temp;"
 
-            Dim InsertCMDAbt As New Data.OleDb.OleDbCommand(sSQL, CType(m_Conn, OleDb.OleDbConnection))
+            Dim InsertCMDAbt As New Data.OleDb.OleDbCommand(sSQL, m_Conn)
             RowsAffected = InsertCMDAbt.ExecuteNonQuery()
 
         Catch error_found As Exception
@@ -1251,9 +1232,6 @@ Public Class frm_StartOutlookUpdate
 
         Try
             '-------------------------------------------------------
-            Dim Path As String
-            Path = IO.Path.GetTempPath
-
             '-------------------------------------------------------
             If IO.File.Exists(IO.Path.GetTempPath & "\" & strSyncDB) Then
                 IO.File.Delete(IO.Path.GetTempPath & "\" & strSyncDB)
@@ -1317,8 +1295,8 @@ Public Class frm_StartOutlookUpdate
             If letItRun Then
                 For i As Integer = 0 To RegSubKeyList - 1
                     'Suche nach dem Pfad zum Verein in der Registry
-                    If Mid(strSubkeys(i).ToString, 1, 10) = "LORVEVIK-Verein" Then
-                        SearchFolder = strKeyPath & "\" & strSubkeys(i).ToString
+                    If Mid(strSubkeys(i), 1, 10) = "LORVEVIK-Verein" Then
+                        SearchFolder = strKeyPath & "\" & strSubkeys(i)
                         lSearchDir = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(SearchFolder)
                     End If
                 Next
