@@ -20,7 +20,7 @@ Public Class frm_StartOutlookUpdate
     ''' seen during Application.DoEvents.
     ''' </summary>
     Public letItRun As Boolean = True
-    Private mTxt As String
+    Private mMandant As String
     Private strLeerDB As String = "Leersync.icx"
     Private strSyncDB As String = "Sync.icx"
     Dim DatenPfad As String = Application.StartupPath
@@ -47,9 +47,9 @@ Public Class frm_StartOutlookUpdate
         ' DoEvents lets the button swap paint before the long import blocks the UI thread.
         Application.DoEvents()
 
-        mTxt = Trim(txt_Mandant.Text)
+        mMandant = Trim(txt_Mandant.Text)
 
-        My.Settings.Mandant = mTxt
+        My.Settings.Mandant = mMandant
         My.Settings.BenDefOrdner = rb_UserDefOrdner.Checked
         My.Settings.Verteiler = ckb_Verteilerlisten.Checked
         My.Settings.Kontakte = ckb_TelMailContact.Checked
@@ -76,7 +76,7 @@ Public Class frm_StartOutlookUpdate
         '1.0.0.2 Einstellungen speichern
         My.Settings.Save()
 
-        If mTxt = "" Then
+        If mMandant = "" Then
             btn_Abort.Enabled = False
             btn_Abort.Visible = False
             btn_Update.Enabled = True
@@ -247,7 +247,7 @@ Public Class frm_StartOutlookUpdate
 
         Dim InfoPool As FileInfo
         Dim MandantID As Long
-        Dim ImportMandanten As New Class_PoolImport(mTxt)
+        Dim ImportMandanten As New Class_PoolImport(mMandant)
         Dim FileLen As Integer
         Dim AktText As String
 
@@ -258,7 +258,7 @@ Public Class frm_StartOutlookUpdate
         If File.Exists(InfoPool.FullName) Then
             FileLen = CInt(InfoPool.Length)
         Else
-            MessageBox.Show("Mandant mit dem Kürzel " & mTxt & " existiert nicht." & _
+            MessageBox.Show("Mandant mit dem Kürzel " & mMandant & " existiert nicht." & _
                             vbCrLf & vbCrLf & _
                             "Importvorgang wird abgebrochen", "Mandant fehlt", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
@@ -267,7 +267,7 @@ Public Class frm_StartOutlookUpdate
         End If
 
         ' Import errors are reported, but the run continues to the Outlook transfer.
-        AktText = Import_Verein_Stammdaten(MandantID, mTxt)
+        AktText = Import_Verein_Stammdaten(MandantID, mMandant)
         If AktText <> "" Then
             MessageBox.Show("Folgender Importfehler ist aufgetreten:" & AktText, "Fehler", _
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -275,7 +275,7 @@ Public Class frm_StartOutlookUpdate
         '
         ' Lesen der Mitgliederdaten
         ' 
-        AktText = Lesen_Mitglieder(MandantID, mTxt, FileLen)
+        AktText = Lesen_Mitglieder(MandantID, mMandant, FileLen)
         If AktText <> "" Then
             MessageBox.Show("Folgender Importfehler ist aufgetreten:" & AktText, _
                 "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -291,7 +291,7 @@ Public Class frm_StartOutlookUpdate
         Dim Contact As Outlook.ContactItem = Nothing
 
         Dim cmdFill As System.Data.OleDb.OleDbCommand
-        Dim myConnString As New System.Data.OleDb.OleDbConnection
+        Dim myConn As New System.Data.OleDb.OleDbConnection
 
         Dim myDataTabtmp As DataTable = Nothing
         Dim myAdapterTmp As System.Data.OleDb.OleDbDataAdapter
@@ -375,16 +375,16 @@ Public Class frm_StartOutlookUpdate
 
         'Verbindung zur DB Sync.icx aufbauen
 
-        myConnString.ConnectionString = _
+        myConn.ConnectionString = _
                                         "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Path.GetTempPath & "\" & strSyncDB + ";Persist Security Info=True;Jet OLEDB:Database Password=YOUR_DB_PASSWORD"
-        myConnString.Open()
-        cmdFill = myConnString.CreateCommand
+        myConn.Open()
+        cmdFill = myConn.CreateCommand
 
         'Einlesen des Datensatzes der zukünftigen Kontakte aus Sync.icx
         cmdFill.CommandText = "select * from tbl_Mitglied WHERE Nachname is not null AND trim(Nachname) > ''"
         ' The same query is run twice: once into a table only to count rows for the progress bar,
         ' then again as a reader for the sync.
-        myAdapterTmp = New OleDbDataAdapter(cmdFill.CommandText, myConnString.ConnectionString)
+        myAdapterTmp = New OleDbDataAdapter(cmdFill.CommandText, myConn.ConnectionString)
         myDataTabtmp = New DataTable()
         myAdapterTmp.Fill(myDataTabtmp)
         SatzCounter = myDataTabtmp.Rows.Count
@@ -424,14 +424,14 @@ Public Class frm_StartOutlookUpdate
             End If
 
             'Benötigte Properties füllen
-            Dim MitgliedsNr As Outlook.UserProperty = Contact.UserProperties.Add("MitgliedID", _
+            Dim MitgliedID As Outlook.UserProperty = Contact.UserProperties.Add("MitgliedID", _
                                             Outlook.OlUserPropertyType.olNumber, True, 1)
-            Dim SPGMNR As Outlook.UserProperty = Contact.UserProperties.Add("LORVEVIKMitgliedsnummer", _
+            Dim LORVEVIKMNr As Outlook.UserProperty = Contact.UserProperties.Add("LORVEVIKMitgliedsnummer", _
                                             Outlook.OlUserPropertyType.olNumber, True, 1)
 
             'Fachgruppen laden
             Dim sqlCommand As OleDbCommand
-            sqlCommand = myConnString.CreateCommand()
+            sqlCommand = myConn.CreateCommand()
             sqlCommand.CommandText = "select tbl_N_Abteilung.Abteilung" & _
                     " as myAbt" & _
                     " FROM tbl_N_Abteilung, tbl_In_Abteilung" & _
@@ -453,7 +453,7 @@ Public Class frm_StartOutlookUpdate
                     Or (ckb_TelMailContact.Checked = False) Then
                     'Fachgruppen dem Kontakt-Objekt hinzufügen
                     If Trim(myReader("Mitgliedsnummer").ToString) > "" Then
-                        SPGMNR.Value = myReader("Mitgliedsnummer").ToString
+                        LORVEVIKMNr.Value = myReader("Mitgliedsnummer").ToString
                     End If
 
                     If Trim(myReader("Vorname").ToString) > "" Then Contact.FirstName = myReader("Vorname").ToString
@@ -488,7 +488,7 @@ Public Class frm_StartOutlookUpdate
                             ' Example: client ABC and department Jugend give the categories
                             ' strKateg;ABC Jugend. The list name prefix must match the DLName test
                             ' in delVerteiler.
-                            Contact.Categories = Contact.Categories & ";" & mTxt & " " & Fachgruppe("myAbt").ToString
+                            Contact.Categories = Contact.Categories & ";" & mMandant & " " & Fachgruppe("myAbt").ToString
                             strVerteiler = "LORVEVIK " & Fachgruppe("myAbt").ToString
                             If ckb_Verteilerlisten.Checked = True Then verteilerLAnlegen(Contact, WorkFolder, strVerteiler)
 
@@ -504,7 +504,7 @@ Public Class frm_StartOutlookUpdate
                             While Fachgruppe.Read
                                 'ohne Austrittsdatum oder Austrittsdatum später als heute
 
-                                Contact.Categories = Contact.Categories & ";" & mTxt & " " & Fachgruppe("myAbt").ToString
+                                Contact.Categories = Contact.Categories & ";" & mMandant & " " & Fachgruppe("myAbt").ToString
                                 strVerteiler = "LORVEVIK " & Fachgruppe("myAbt").ToString
                                 If ckb_Verteilerlisten.Checked = True Then verteilerLAnlegen(Contact, WorkFolder, strVerteiler)
 
@@ -534,7 +534,7 @@ Public Class frm_StartOutlookUpdate
                         Or (ckb_TelMailContact.Checked = False) Then
                         'Fachgruppen dem Kontakt-Objekt hinzufügen
                         If Trim(myReader("Mitgliedsnummer").ToString) > "" Then
-                            SPGMNR.Value = myReader("Mitgliedsnummer").ToString
+                            LORVEVIKMNr.Value = myReader("Mitgliedsnummer").ToString
                         End If
 
                         If Trim(myReader("Vorname").ToString) > "" Then Contact.FirstName = myReader("Vorname").ToString
@@ -554,7 +554,7 @@ Public Class frm_StartOutlookUpdate
                         'ckb_Verteilerlisten checked
                         While Fachgruppe.Read
 
-                            Contact.Categories = Contact.Categories & ";" & mTxt & " " & Fachgruppe("myAbt").ToString
+                            Contact.Categories = Contact.Categories & ";" & mMandant & " " & Fachgruppe("myAbt").ToString
                             strVerteiler = "LORVEVIK " & Fachgruppe("myAbt").ToString
                             If ckb_Verteilerlisten.Checked = True Then verteilerLAnlegen(Contact, WorkFolder, strVerteiler)
 
@@ -571,7 +571,7 @@ Public Class frm_StartOutlookUpdate
                         ' remove that member's Outlook contact, because count(*) then returns 0
                         ' for the number.
                         Dim c_Deletestring As String = "DELETE FROM tbl_Mitglied WHERE ID_Mitglied=" & myReader("ID_Mitglied")
-                        DeleteSatzCmd = New OleDb.OleDbCommand(c_Deletestring, myConnString)
+                        DeleteSatzCmd = New OleDb.OleDbCommand(c_Deletestring, myConn)
                         DeleteSatzCmd.ExecuteNonQuery()
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -597,7 +597,7 @@ Public Class frm_StartOutlookUpdate
 
 
 
-        myConnString.Close()
+        myConn.Close()
         tspgb_Load.Value = 0
 
         deleteContact(WorkFolder)
@@ -618,13 +618,13 @@ Public Class frm_StartOutlookUpdate
         Dim objElement As Object
         Dim item As Outlook.DistListItem
         Dim readerAbt As OleDbDataReader
-        Dim theConnString As OleDbConnection
+        Dim theConn As OleDbConnection
         Dim cmd As OleDbCommand
         'Verteiler der Abteilungen aus der DB löschen
-        theConnString = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Path.GetTempPath & "\" & strSyncDB + ";Persist Security Info=True;Jet OLEDB:Database Password=YOUR_DB_PASSWORD")
-        cmd = New OleDbCommand("select Abteilung From tbl_N_Abteilung", theConnString)
+        theConn = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Path.GetTempPath & "\" & strSyncDB + ";Persist Security Info=True;Jet OLEDB:Database Password=YOUR_DB_PASSWORD")
+        cmd = New OleDbCommand("select Abteilung From tbl_N_Abteilung", theConn)
 
-        theConnString.Open()
+        theConn.Open()
         readerAbt = cmd.ExecuteReader()
         While readerAbt.Read()
             For Each objElement In AddressListe.Items
@@ -636,7 +636,7 @@ Public Class frm_StartOutlookUpdate
                 End If
             Next
         End While
-        theConnString.Close()
+        theConn.Close()
 
     End Function
 
@@ -706,8 +706,8 @@ Public Class frm_StartOutlookUpdate
 
         Dim Contact As Outlook.ContactItem = Nothing
         Dim katName As String = "LORVEVIK Verein"
-        Dim testresult As Object
-        Dim StringMNrs As Double()
+        Dim AktMNr As Object
+        Dim MitglNrs As Double()
         Dim countItemsKat As Integer
 
         Try
@@ -742,26 +742,26 @@ Public Class frm_StartOutlookUpdate
             End Try
 
             'Mitgliedsstammzahlen in ein Array zusammenfassen
-            ReDim StringMNrs(countItemsKat)
+            ReDim MitglNrs(countItemsKat)
             Try
-                Dim Aktdoppelt As Integer = 0
+                Dim AktPos As Integer = 0
                 For Each Contact In Addressliste.Items.Restrict("[Kategorien]='" & katName & "'")
-                    StringMNrs(Aktdoppelt) = CDbl(Contact.UserProperties("LORVEVIKMitgliedsnummer").Value)
-                    Aktdoppelt += 1
+                    MitglNrs(AktPos) = CDbl(Contact.UserProperties("LORVEVIKMitgliedsnummer").Value)
+                    AktPos += 1
                 Next
             Catch ex As Exception
 
             End Try
 
             Try
-                For i As Integer = 0 To (StringMNrs.Length - 2)
-                    testresult = StringMNrs(i)
+                For i As Integer = 0 To (MitglNrs.Length - 2)
+                    AktMNr = MitglNrs(i)
                     ' Find returns the first contact in the folder with this number. The number is
                     ' concatenated unquoted, so it is compared as a number.
-                    Contact = Addressliste.Items.Find("[LORVEVIKMitgliedsnummer]=" & testresult)
-                    testresult = Convert.ToString(testresult)
+                    Contact = Addressliste.Items.Find("[LORVEVIKMitgliedsnummer]=" & AktMNr)
+                    AktMNr = Convert.ToString(AktMNr)
 
-                    cmdCheckMember.CommandText = "select count(*) from tbl_Mitglied WHERE Mitgliedsnummer = " & testresult
+                    cmdCheckMember.CommandText = "select count(*) from tbl_Mitglied WHERE Mitgliedsnummer = " & AktMNr
                     counter = CInt(cmdCheckMember.ExecuteScalar)
 
                     If counter = 0 Then
